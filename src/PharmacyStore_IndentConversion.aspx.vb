@@ -110,6 +110,7 @@ Public Class PharmacyStore_IndentConversion
                 ' supplier code leaves the detail list empty.
                 If Not IsDBNull(objINDENTList.Rows(0)("su_code")) Then
                     hidSelectedSupplier.Value = Trim(objINDENTList.Rows(0)("su_code"))
+                    hdnIndex.Value = 0
                     FillDetailsRepeater()
                 Else
                     hidSelectedSupplier.Value = ""
@@ -158,8 +159,8 @@ Public Class PharmacyStore_IndentConversion
                         row.Attributes.Add("class", "TableData rwselect")
                         ' Supplier names are JavaScript-encoded because they are placed inside a
                         ' quoted script string.
-                        objGenFun.RunScript(Me, "$('#divpurchasemain').text('Indent Details : " & HttpUtility.JavaScriptStringEncode(StrConv(row.Cells(1).Attributes("data-supplier"), VbStrConv.ProperCase)) & "');", True)
-                        strSupplierName = "Add purchase details :: Supplier - " & StrConv(row.Cells(1).Attributes("data-supplier"), VbStrConv.ProperCase)
+                        objGenFun.RunScript(Me, "$('#divpurchasemain').text('Indent Details : " & HttpUtility.JavaScriptStringEncode(StrConv(row.Cells(2).Attributes("data-supplier"), VbStrConv.ProperCase)) & "');", True)
+                        strSupplierName = "Add purchase details :: Supplier - " & StrConv(row.Cells(2).Attributes("data-supplier"), VbStrConv.ProperCase)
                     End If
                 Next
                 ' hdnslno matches the selected supplier only when the add-purchase dialog was

@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="IndentConversion.aspx.vb" Inherits="PharmacyStore_IndentConversion" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="IndentConversion.aspx.vb" Inherits="PharmacyStore_IndentConversion" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html xmlns="http://www.w3.org/1999/xhtml">
@@ -10,6 +10,8 @@
     <link href="../css/NSStyle.css" rel="stylesheet" type="text/css" />
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet"
         type="text/css" />
+    <script type="text/javascript" src="../jqueryui/js/jquery.min.js"></script>
+    <script type="text/javascript" src="IndentConversion.js"></script>
     <script type="text/javascript" src="../jqueryui/js/jquery.dataTables.js"></script>
     <script src="../jqueryui/js/jquery-DT-pagination.js" type="text/javascript"></script>
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
@@ -64,29 +66,28 @@
                                        
                                     </tr>
                                 </thead>
-                            </table>
                         </HeaderTemplate>
                         <ItemTemplate>
                             <tr id="rptRW" runat="server" class="TableData" data-sucode='<%#Container.DataItem("su_code")%>' data-slno='<%#Container.ItemIndex+1 %>'>
                                 <td style="width:1%;">
                                     
                                 </td>
-                                <td style="text-align: right; padding-right: 1%; width:3%;" class="highlightTR" data-slno='<%#Container.ItemIndex+1 %>'>
+                                <td runat="server" style="text-align: right; padding-right: 1%; width:3%;" class="highlightTR" data-slno='<%#Container.ItemIndex+1 %>'>
                                     <%#Container.ItemIndex+1%>
                                 </td>
-                                <td class="tdsupp highlightTR" data-supplier='<%# Container.DataItem("suc_name")%>' data-sucode='<%# Container.DataItem("su_code")%>' style="text-align: left; font-size: 12px; " data-slno='<%#Container.ItemIndex+1 %>'>
+                                <td runat="server" class="tdsupp highlightTR" data-supplier='<%# Container.DataItem("suc_name")%>' data-sucode='<%# Container.DataItem("su_code")%>' style="text-align: left; font-size: 12px; " data-slno='<%#Container.ItemIndex+1 %>'>
                                     <%#Strings.StrConv(Container.DataItem("suc_name"), 3)%>
                                     <input type="hidden" id="hidSUCODE" runat="server" value='<%# Container.DataItem("SU_CODE")%>' />
                                     <input type="hidden" id="hidSupplierDesc" value='<%#Strings.StrConv(Container.DataItem("suc_name"), 3)%>' />
                                 </td>
-                                <td style="text-align: right; padding-right: 15%;width:10%;" class="highlightTR" data-slno='<%#Container.ItemIndex+1%>'>
+                                <td runat="server" style="text-align: right; padding-right: 15%;width:10%;" class="highlightTR" data-slno='<%#Container.ItemIndex+1%>'>
                                        <%# FormatNumber(CDbl(Container.DataItem("amt")), Val(hidDecimalRound.Value), , , False)%>
                                     <input type="hidden" id="hdnamt" runat="server" value='<%#Container.DataItem("amt")%>' />
                                 </td>
-                                <td class="tdchkmark" data-slno='<%#Container.ItemIndex+1 %>'>
+                                <td runat="server" class="tdchkmark" data-slno='<%#Container.ItemIndex+1 %>'>
                                     <input id="chkmark" runat="server" data-supplier='<%#Container.DataItem("suc_name")%>' class="chkmark" data-sucode='<%#Container.DataItem("su_code")%>' type="checkbox" />
                                 </td>
-                                <td class="selectclass highlightTR" data-slno='<%#Container.ItemIndex+1 %>'>
+                                <td runat="server" class="selectclass highlightTR" data-slno='<%#Container.ItemIndex+1 %>'>
                                     <img src="../Img/AddToList.png" alt="" title="Add Purchase Order" id="btnremarks"
                                         style="float: left; cursor: default;" data-sucode='<%# Container.DataItem("su_code")%>'>
                                     <input type="hidden" id="hiddelivery" runat="server" value='<%# Container.DataItem("POC_DELIVERY")%>' class="hdndel" />
@@ -112,6 +113,12 @@
                     <div id="divCloseRemarks" style="position: absolute; top: 0px; background-color: rgb(211, 71, 27);
                         z-index: 35; right: 0px;">
                         <asp:ImageButton ID="btnCloseRemarks" runat="server" ImageUrl="../Img/whiteclose.png" />
+                    </div>
+                    <div>
+                        <h3>Add purchase details</h3>
+                        <table>
+                            <tr>
+                                <td>
                                     <input type="text" id="txtdelivery" runat="server" headerstyle-horizontalalign="left" autocomplete="off" tabindex="5" spellcheck="false" placeholder="Delivery" style="text-align: left;
                                         padding-right: 2px;width:30%;" size="60" value="IMMEDIATE" />
                                     <input type="text" onkeypress="return NumbersOnly(event);" id="txtpayment" runat="server" headerstyle-horizontalalign="left" autocomplete="off" tabindex="5" spellcheck="false" placeholder="Payment" style="text-align: left;
