@@ -8,9 +8,10 @@ ROOT=$PWD
 PGBIN=/usr/lib/postgresql/15/bin
 export MONO_IOMAP=all
 
-if ! command -v fastcgi-mono-server4 >/dev/null || ! command -v nginx >/dev/null || [ ! -x $PGBIN/initdb ]; then
+PACKAGES="mono-devel mono-fastcgi-server4 nginx-light postgresql curl"
+if ! dpkg -s $PACKAGES >/dev/null 2>&1; then
     apt-get update
-    DEBIAN_FRONTEND=noninteractive apt-get install -y mono-devel mono-fastcgi-server4 nginx-light postgresql
+    DEBIAN_FRONTEND=noninteractive apt-get install -y $PACKAGES
 fi
 npm ci --no-audit --no-fund
 mkdir -p src/jqueryui/js .run
