@@ -6,7 +6,6 @@ set -euo pipefail
 cd "$(dirname "$(readlink -f "$0")")"
 ROOT=$PWD
 PGBIN=/usr/lib/postgresql/15/bin
-export MONO_IOMAP=all
 
 PACKAGES="mono-devel mono-fastcgi-server4 nginx-light postgresql curl"
 if ! dpkg -s $PACKAGES >/dev/null 2>&1; then
