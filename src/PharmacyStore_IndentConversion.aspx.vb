@@ -283,9 +283,9 @@ Public Class PharmacyStore_IndentConversion
                         ' Item checkboxes are read by position, so row intcnt of RPTindentdetails
                         ' must be the same indent line as row intcnt of the freshly queried
                         ' dtinditems. The per-item check applies only when item selection mode is
-                        ' on and the detail repeater holds rows; otherwise every indent line of
-                        ' the supplier is taken.
-                        If (chkitemselect.Checked = True) And (RPTindentdetails.Items.Count > 0) Then
+                        ' on and the detail repeater holds this supplier's rows; otherwise every
+                        ' indent line of the supplier is taken.
+                        If (chkitemselect.Checked = True) And (RPTindentdetails.Items.Count > 0) And Trim(objindentdetails.Supplier) = Trim(hidSelectedSupplier.Value) Then
                             If CType(rptritem.Items(intcnt).FindControl("chkitemsmark"), HtmlInputCheckBox).Checked = False Then
                                 isIndentmultiselected = False
                             End If

@@ -78,16 +78,18 @@ Public Class JobTests
 
     <Fact>
     Public Sub J5_ItemWiseSelectionSavesOnlyTheTickedLines()
-        AddStore("TJ5", 7, 30, {"I1", "IT1", "SU1", 11, 10, 18.5}, {"I1", "IT2", "SU1", 11, 2, 42.25}, {"I1", "IT3", "SU1", 11, 3, 28})
+        AddStore("TJ5", 7, 30, {"I1", "IT1", "SU1", 11, 10, 18.5}, {"I1", "IT2", "SU1", 11, 2, 42.25}, {"I1", "IT3", "SU1", 11, 3, 28}, {"I2", "IT1", "SU2", 12, 4, 18.5})
         Dim objPage As New PageClient("TJ5", "H01")
         objPage.Open(PagePath)
         objPage.PostBack("cmdhide", New Dictionary(Of String, String) From {{"chkitemselect", "on"}})
         Assert.DoesNotContain("$chkitemsmark", objPage.Html)
         objPage.PostBack("BTNshowDetails", New Dictionary(Of String, String) From {{"hidSelectedSupplier", "SU1"}})
-        objPage.PostBack("cmdSavenew", New Dictionary(Of String, String) From {{objPage.SupplierField("SU1", "chkmark"), "on"}, {"RPTindentdetails$ctl02$chkitemsmark", "on"}})
+        ' The ticks are SU1's lines; SU2, ticked but not shown, gives all its lines.
+        objPage.PostBack("cmdSavenew", New Dictionary(Of String, String) From {{objPage.SupplierField("SU1", "chkmark"), "on"},
+            {objPage.SupplierField("SU2", "chkmark"), "on"}, {"RPTindentdetails$ctl02$chkitemsmark", "on"}})
         Assert.Contains("ShowError('Info','Saved Successfully');", objPage.Html)
         Assert.Contains("HideCheckBox();", objPage.Html)
-        Assert.Equal("IT2", Table("SELECT it_code FROM purchase_order_line WHERE st_code = 'TJ5'").Rows.Cast(Of DataRow).Single()(0))
+        Assert.Equal({"I1 IT2", "I2 IT1"}, Table("SELECT in_no, it_code FROM purchase_order_line WHERE st_code = 'TJ5' ORDER BY in_no").Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1)))
         Assert.Equal(2, Table("SELECT 1 FROM pending_indent WHERE st_code = 'TJ5'").Rows.Count)
     End Sub
 End Class
