@@ -5,7 +5,7 @@ Public Class JobTests
     Private Const PagePath As String = "PharmacyStore/IndentConversion.aspx"
 
     <Fact>
-    Public Sub J1_OpenListsTheSuppliersAndTheFirstSuppliersLines()
+    Public Sub OpenListsTheSuppliersAndTheFirstSuppliersLines()
         AddStore("TJ1", 7, 30, {"I1", "IT1", "SU1", 11, 10, 18.5}, {"I1", "IT2", "SU2", 12, 4, 42.25})
         Dim objPage As New PageClient("TJ1", "H01")
         objPage.Open(PagePath)
@@ -26,7 +26,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J2_ChoosingASupplierListsItsLines()
+    Public Sub ChoosingASupplierListsItsLines()
         AddStore("TJ2", 7, 30, {"I1", "IT1", "SU1", 11, 10, 18.5}, {"I1", "IT2", "SU2", 12, 4, 42.25})
         Dim objPage As New PageClient("TJ2", "H01")
         objPage.Open(PagePath)
@@ -38,7 +38,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J3_AddPurchaseDetailsOpensTheDialogAndTheOrderKeepsThem()
+    Public Sub AddPurchaseDetailsOpensTheDialogAndTheOrderKeepsThem()
         Dim strTitle As String = "Add purchase details :: Supplier - Northern Hospital And Surgical Pharmaceutical Distributors Private Limited"
         Table("INSERT INTO supplier VALUES ('SULONG', @p0) ON CONFLICT DO NOTHING", UCase(Mid(strTitle, 36)))
         AddStore("TJ3", 7, 30, {"I1", "IT1", "SULONG", 11, 10, 18.5})
@@ -58,7 +58,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J4_SaveMakesOneOrderPerTickedSupplierAndTakesItsLinesOff()
+    Public Sub SaveMakesOneOrderPerTickedSupplierAndTakesItsLinesOff()
         AddStore("TJ4", 7, 30, {"I1", "IT1", "SU1", 11, 10, 18.5}, {"I2", "IT1", "SU1", 11, 5, 18.5},
                  {"I2", "IT2", "SU1", 11, 2, 42.25}, {"I2", "IT3", "SU2", 12, 3, 28})
         Dim objPage As New PageClient("TJ4", "H01")
@@ -77,7 +77,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J5_ItemWiseSelectionSavesOnlyTheTickedLines()
+    Public Sub ItemWiseSelectionSavesOnlyTheTickedLines()
         AddStore("TJ5", 7, 30, {"I1", "IT1", "SU1", 11, 10, 18.5}, {"I1", "IT2", "SU1", 11, 2, 42.25}, {"I1", "IT3", "SU1", 11, 3, 28}, {"I2", "IT1", "SU2", 12, 4, 18.5})
         Dim objPage As New PageClient("TJ5", "H01")
         objPage.Open(PagePath)
