@@ -76,9 +76,9 @@
                                     <%#Container.ItemIndex+1%>
                                 </td>
                                 <td runat="server" class="tdsupp highlightTR" data-supplier='<%# Container.DataItem("suc_name")%>' data-sucode='<%# Container.DataItem("su_code")%>' style="text-align: left; font-size: 12px; " data-slno='<%#Container.ItemIndex+1 %>'>
-                                    <%#Strings.StrConv(Container.DataItem("suc_name"), 3)%>
+                                    <%#Strings.StrConv(Container.DataItem("suc_name"), VbStrConv.ProperCase)%>
                                     <input type="hidden" id="hidSUCODE" runat="server" value='<%# Container.DataItem("SU_CODE")%>' />
-                                    <input type="hidden" id="hidSupplierDesc" value='<%#Strings.StrConv(Container.DataItem("suc_name"), 3)%>' />
+                                    <input type="hidden" id="hidSupplierDesc" value='<%#Strings.StrConv(Container.DataItem("suc_name"), VbStrConv.ProperCase)%>' />
                                 </td>
                                 <td runat="server" style="text-align: right; padding-right: 15%;width:10%;" class="highlightTR" data-slno='<%#Container.ItemIndex+1%>'>
                                        <%# FormatNumber(CDbl(Container.DataItem("amt")), Val(hidDecimalRound.Value), , , False)%>
@@ -198,7 +198,7 @@
                                         <%#Container.DataItem("mcc_alias")%>
                                     </td>
                                     <td style="">
-                                        <%#Strings.StrConv(Container.DataItem("itc_desc"), 3)%>
+                                        <%#Strings.StrConv(Container.DataItem("itc_desc"), VbStrConv.ProperCase)%>
                                         <input type="hidden" id="hidSupplierCode" runat="server" value='<%# Container.DataItem("SU_CODE")%>' />
                                         <input type="hidden" id="hidMedicine" runat="server" style="text-align: right;" value='<%# Container.DataItem("itc_desc")%>' />
                                         <input type="hidden" id="hiditemcode" runat="server" value='<%# Container.DataItem("IT_CODE")%>' />
