@@ -59,7 +59,6 @@ Public Class PharmacyStore_IndentConversion
                 FillRepeater()
 
             Catch ex As Exception
-                Dim objGenFun As New GenFunction
                 objGenFun.AddToLogFile("Method : " & MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             End Try
         End If
@@ -88,7 +87,6 @@ Public Class PharmacyStore_IndentConversion
 
             GetDecimalInformationToHiddenFields = True
         Catch ex As Exception
-            Dim objGenFun As New GenFunction
             objGenFun.AddToLogFile("Method : " & MethodInfo.GetCurrentMethod.Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
             GetDecimalInformationToHiddenFields = False
         End Try
@@ -220,7 +218,6 @@ Public Class PharmacyStore_IndentConversion
 
             Dim objInddetails As IndentConversionDetailsDTO
             Dim objindenttodelete As IndentsToDelete
-            Dim objGenFunction As GenFunction
 
             dtinditems = New DataTable
 
@@ -233,7 +230,6 @@ Public Class PharmacyStore_IndentConversion
             istxn = False
             isselected = False
             isAllItemsSelected = False
-            objGenFunction = New GenFunction
             For intsupp = 0 To rptr.Items.Count - 1
                 If CType(rptr.Items(intsupp).FindControl("chkmark"), HtmlInputCheckBox).Checked = True Then
                     isselected = True
@@ -349,7 +345,7 @@ Public Class PharmacyStore_IndentConversion
                             ' converted. The button is re-enabled so the user can retry after
                             ' fixing the item.
                             If IsDBNull(dtinditems.Rows(intcnt)("ITC_PURTYPE")) Then
-                                objGenFunction.RunScript(Me, "ShowError('Warning','Purchase quantity type not set for " & HttpUtility.JavaScriptStringEncode(Convert.ToString(dtinditems.Rows(intcnt)("itc_desc"))) & "');", True)
+                                objGenFun.RunScript(Me, "ShowError('Warning','Purchase quantity type not set for " & HttpUtility.JavaScriptStringEncode(Convert.ToString(dtinditems.Rows(intcnt)("itc_desc"))) & "');", True)
                                 cmdSavenew.Disabled = False
                                 Exit Sub
                             Else
@@ -358,7 +354,7 @@ Public Class PharmacyStore_IndentConversion
                             If Not IsDBNull(dtinditems.Rows(intcnt)("ITC_FRETYPE")) Then
                                 objInddetails.FreeType = Trim(dtinditems.Rows(intcnt)("ITC_FRETYPE"))
                             Else
-                                objGenFunction.RunScript(Me, "ShowError('Warning','Free quantity type not set for " & HttpUtility.JavaScriptStringEncode(Convert.ToString(dtinditems.Rows(intcnt)("itc_desc"))) & "');", True)
+                                objGenFun.RunScript(Me, "ShowError('Warning','Free quantity type not set for " & HttpUtility.JavaScriptStringEncode(Convert.ToString(dtinditems.Rows(intcnt)("itc_desc"))) & "');", True)
                                 cmdSavenew.Disabled = False
                                 Exit Sub
                             End If
@@ -426,7 +422,7 @@ Public Class PharmacyStore_IndentConversion
                     ' istxn is not reset per supplier, so this warning fires only while no line
                     ' has been taken from this or any earlier checked supplier.
                     If istxn = False Then
-                        objGenFunction.RunScript(Me, "ShowError('Warning','Please select atleast one indent');", True)
+                        objGenFun.RunScript(Me, "ShowError('Warning','Please select atleast one indent');", True)
                         cmdSavenew.Disabled = False
                         Exit Sub
                     End If
@@ -435,7 +431,7 @@ Public Class PharmacyStore_IndentConversion
                 End If
             Next intsupp
             If isselected = False Then
-                objGenFunction.RunScript(Me, "ShowError('Warning','Please select atleast one supplier');", True)
+                objGenFun.RunScript(Me, "ShowError('Warning','Please select atleast one supplier');", True)
                 cmdSavenew.Disabled = False
                 Exit Sub
 
