@@ -219,8 +219,6 @@ Public Class PharmacyStore_IndentConversion
             Dim objInddetails As IndentConversionDetailsDTO
             Dim objindenttodelete As IndentsToDelete
 
-            dtinditems = New DataTable
-
             Dim objPharBLLTemp As PharmacyStoreBLL = New PharmacyStoreBLL()
             Dim rptr As Repeater
             Dim rptritem As Repeater
@@ -242,7 +240,6 @@ Public Class PharmacyStore_IndentConversion
                     objindentdetails.Payment = Val(Trim(CType(rptr.Items(intsupp).FindControl("hidpayment"), HtmlInputHidden).Value))
                     objindentdetails.Remark = Trim(CType(rptr.Items(intsupp).FindControl("hidremark"), HtmlInputHidden).Value)
                     objindentdetails.Despatch = Trim(CType(rptr.Items(intsupp).FindControl("hiddespatch"), HtmlInputHidden).Value)
-                    dtorderparams = New DataTable
                     objPharBLL = New PharmacyStoreBLL
                     dtorderparams = objPharBLL.GetPurchaseOrderParameters(Session("StoreCounter"), Session("HoCode"))
                     ' The days come from the store's PO settings. For example, psn_poexpday = 7
@@ -261,7 +258,6 @@ Public Class PharmacyStore_IndentConversion
                         End If
                     End If
                     isIndentmultiselected = True
-                    dtinditems = New DataTable
                     lstindpurdet = New List(Of IndentConversionDetailsDTO)
                     ' The NoQuotation query value must pick the same query here as in
                     ' FillDetailsRepeater, or the row positions used for the item checkboxes would
